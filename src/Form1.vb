@@ -16,6 +16,7 @@ Public Class Form1
         InitializeComponent()
 
         '初期化ロジックは InitializeComponent() 呼び出しの後で行います。
+        Me.scnNWind.ConnectionString = ConfigurationManager.ConnectionStrings("NWind").ConnectionString
 
     End Sub
 

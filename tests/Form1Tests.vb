@@ -1,0 +1,94 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TestReader
+Imports Xunit
+
+Public Class Form1Tests
+
+    ' Runs action on the shown form, closing each MessageBox that it opens (Mono keeps its text in
+    ' msgbox_text); returns their messages in order.
+    Private Shared Function MessageBoxes(form As Form1, action As Action) As List(Of String)
+        Dim messages As New List(Of String)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
+                    messages.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                    box.Close()
+                Next
+            End Sub
+        timer.Start()
+        action()
+        timer.Dispose()
+        Return messages
+    End Function
+
+    ' Starts the SQL Server stand-in that the tests' build puts beside them and waits until it listens.
+    Private Shared Function StartStandIn() As Process
+        Dim standIn As Process = Process.Start(New ProcessStartInfo("mono", "SqlServerStandIn.exe") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        standIn.StandardOutput.ReadLine()
+        Return standIn
+    End Function
+
+    <Fact>
+    Public Sub CalcShowsTheDivideByZeroThenTheEndOfTheCheck()
+        Using form As New Form1
+            form.Show()
+            Assert.Equal({New DivideByZeroException().Message, "演算と結果のチェックを終了しました"}, MessageBoxes(form, AddressOf form.btnCalc.PerformClick))
+            Assert.True(form.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReadListsEveryCompanyInNameOrderAndTimesTheRead()
+        Dim standIn As Process = StartStandIn()
+        Try
+            Using form As New Form1
+                form.Show()
+                Assert.Empty(MessageBoxes(form, AddressOf form.btnRead.PerformClick))
+                Assert.Equal({"Alfreds Futterkiste", "Antonio Moreno Taquería", "Bólido Comidas preparadas", "Ernst Handel", "Frankenversand", "Königlich Essen"},
+                             form.lstCompanyName.Items.Cast(Of String)())
+                Assert.Matches("^[0-9]+$", form.lblTime.Text)
+            End Using
+        Finally
+            standIn.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SelectingACompanyShowsItsCustomerID()
+        Dim standIn As Process = StartStandIn()
+        Try
+            Using form As New Form1
+                form.Show()
+                Dim ids As New List(Of String)
+                Assert.Empty(MessageBoxes(form,
+                    Sub()
+                        form.btnRead.PerformClick()
+                        form.lstCompanyName.SelectedItem = "Königlich Essen"
+                        ids.Add(form.lblID.Text)
+                        form.lstCompanyName.SelectedItem = "Alfreds Futterkiste"
+                        ids.Add(form.lblID.Text)
+                    End Sub))
+                Assert.Equal({"KOENE", "ALFKI"}, ids)
+            End Using
+        Finally
+            standIn.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WhereNothingListensReadAndLookUpShowTheConnectionError()
+        Using form As New Form1
+            form.Show()
+            Dim messages As List(Of String) = MessageBoxes(form, AddressOf form.btnRead.PerformClick)
+            Assert.Equal({Record.Exception(AddressOf form.scnNWind.Open).Message}, messages)
+            Assert.Empty(form.lstCompanyName.Items)
+            form.lstCompanyName.Items.Add("Ernst Handel")
+            Assert.Single(MessageBoxes(form, Sub() form.lstCompanyName.SelectedIndex = 0))
+            Assert.Equal("Label1", form.lblID.Text)
+        End Using
+    End Sub
+
+End Class
