@@ -23,13 +23,20 @@ Public Class Form1Tests
         Return messages
     End Function
 
-    ' Starts the SQL Server stand-in that the tests' build puts beside them and waits until it listens.
-    Private Shared Function StartStandIn() As Process
+    ' Runs test on a shown Form1 while the SQL Server stand-in, which the tests' build puts beside them, listens.
+    Private Shared Sub WithStandIn(test As Action(Of Form1))
         Dim standIn As Process = Process.Start(New ProcessStartInfo("mono", "SqlServerStandIn.exe") With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
         standIn.StandardOutput.ReadLine()
-        Return standIn
-    End Function
+        Try
+            Using form As New Form1
+                form.Show()
+                test(form)
+            End Using
+        Finally
+            standIn.Kill()
+        End Try
+    End Sub
 
     <Fact>
     Public Sub CalcShowsTheDivideByZeroThenTheEndOfTheCheck()
@@ -42,26 +49,19 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ReadListsEveryCompanyInNameOrderAndTimesTheRead()
-        Dim standIn As Process = StartStandIn()
-        Try
-            Using form As New Form1
-                form.Show()
+        WithStandIn(
+            Sub(form)
                 Assert.Empty(MessageBoxes(form, AddressOf form.btnRead.PerformClick))
                 Assert.Equal({"Alfreds Futterkiste", "Antonio Moreno Taquería", "Bólido Comidas preparadas", "Ernst Handel", "Frankenversand", "Königlich Essen"},
                              form.lstCompanyName.Items.Cast(Of String)())
                 Assert.Matches("^[0-9]+$", form.lblTime.Text)
-            End Using
-        Finally
-            standIn.Kill()
-        End Try
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub SelectingACompanyShowsItsCustomerID()
-        Dim standIn As Process = StartStandIn()
-        Try
-            Using form As New Form1
-                form.Show()
+        WithStandIn(
+            Sub(form)
                 Dim ids As New List(Of String)
                 Assert.Empty(MessageBoxes(form,
                     Sub()
@@ -72,10 +72,7 @@ Public Class Form1Tests
                         ids.Add(form.lblID.Text)
                     End Sub))
                 Assert.Equal({"KOENE", "ALFKI"}, ids)
-            End Using
-        Finally
-            standIn.Kill()
-        End Try
+            End Sub)
     End Sub
 
     <Fact>
