@@ -48,19 +48,29 @@ Public Class Form1
 
         ' CloseConnection makes the reader's Close also close scnNWind, so a later Open in either
         ' handler does not hit an already-open connection.
-        sdrCompanyName = Me.scmCompanyName.ExecuteReader(CommandBehavior.CloseConnection)
-        intCompanyName = sdrCompanyName.GetOrdinal("CompanyName")
-        ' Ticks are 100-nanosecond units, so lblTime showing 150000 means 15 ms. The measured span
-        ' covers only the read loop.
-        lngStart = System.DateTime.Now.Ticks
-        Me.lstCompanyName.BeginUpdate()
-        With sdrCompanyName
-            Do While .Read
-                Me.lstCompanyName.Items.Add(sdrCompanyName.GetString(intCompanyName))
-            Loop
-            lngEnd = System.DateTime.Now.Ticks
-            .Close()
-        End With
+        Try
+            sdrCompanyName = Me.scmCompanyName.ExecuteReader(CommandBehavior.CloseConnection)
+            intCompanyName = sdrCompanyName.GetOrdinal("CompanyName")
+            Me.lstCompanyName.Items.Clear()
+            ' Ticks are 100-nanosecond units, so lblTime showing 150000 means 15 ms. The measured span
+            ' covers only the read loop.
+            lngStart = System.DateTime.Now.Ticks
+            Me.lstCompanyName.BeginUpdate()
+            With sdrCompanyName
+                Do While .Read
+                    Me.lstCompanyName.Items.Add(sdrCompanyName.GetString(intCompanyName))
+                Loop
+                lngEnd = System.DateTime.Now.Ticks
+                .Close()
+            End With
+
+        Catch exSQL As SqlException
+            MessageBox.Show(exSQL.Message)
+            Exit Sub
+
+        Finally
+            Me.scnNWind.Close()
+        End Try
         Me.lstCompanyName.EndUpdate()
         Me.lblTime.Text = (lngEnd - lngStart).ToString()
 
@@ -88,13 +98,20 @@ Public Class Form1
 
         End Try
 
-        With Me.scmID
-            .Parameters.Item("@CompanyName").Value = Me.lstCompanyName.SelectedItem
-            ' ExecuteScalar returns only the first column of the first row, which is CustomerID.
-            Me.lblID.Text = CStr(.ExecuteScalar)
-        End With
-        ' Closing here keeps the next Open from failing as already open.
-        Me.scnNWind.Close()
+        Try
+            With Me.scmID
+                .Parameters.Item("@CompanyName").Value = Me.lstCompanyName.SelectedItem
+                ' ExecuteScalar returns only the first column of the first row, which is CustomerID.
+                Me.lblID.Text = CStr(.ExecuteScalar)
+            End With
+
+        Catch exSQL As SqlException
+            MessageBox.Show(exSQL.Message)
+
+        Finally
+            ' Closing here keeps the next Open from failing as already open.
+            Me.scnNWind.Close()
+        End Try
 
     End Sub
 

@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports TestReader
@@ -38,6 +39,14 @@ Public Class Form1Tests
         End Try
     End Sub
 
+    ' Runs sql on the stand-in over a connection of its own.
+    Private Shared Sub OnStandIn(form As Form1, sql As String)
+        Using connection As New SqlConnection(form.scnNWind.ConnectionString), command As New SqlCommand(sql, connection)
+            connection.Open()
+            command.ExecuteNonQuery()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CalcShowsTheDivideByZeroThenTheEndOfTheCheck()
         Using form As New Form1
@@ -51,6 +60,9 @@ Public Class Form1Tests
     Public Sub ReadListsEveryCompanyInNameOrderAndTimesTheRead()
         WithStandIn(
             Sub(form)
+                OnStandIn(form, "ALTER TABLE Customers RENAME TO Gone")
+                Assert.Single(MessageBoxes(form, AddressOf form.btnRead.PerformClick))
+                OnStandIn(form, "ALTER TABLE Gone RENAME TO Customers")
                 Assert.Empty(MessageBoxes(form, AddressOf form.btnRead.PerformClick))
                 Assert.Equal({"Alfreds Futterkiste", "Antonio Moreno Taquería", "Bólido Comidas preparadas", "Ernst Handel", "Frankenversand", "Königlich Essen"},
                              form.lstCompanyName.Items.Cast(Of String)())
@@ -63,9 +75,12 @@ Public Class Form1Tests
         WithStandIn(
             Sub(form)
                 Dim ids As New List(Of String)
-                Assert.Empty(MessageBoxes(form,
+                Assert.Single(MessageBoxes(form,
                     Sub()
                         form.btnRead.PerformClick()
+                        OnStandIn(form, "ALTER TABLE Customers RENAME TO Gone")
+                        form.lstCompanyName.SelectedItem = "Ernst Handel"
+                        OnStandIn(form, "ALTER TABLE Gone RENAME TO Customers")
                         form.lstCompanyName.SelectedItem = "Königlich Essen"
                         ids.Add(form.lblID.Text)
                         form.lstCompanyName.SelectedItem = "Alfreds Futterkiste"
