@@ -19,8 +19,11 @@ Public Class Form1Tests
                 Next
             End Sub
         timer.Start()
-        action()
-        timer.Dispose()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
         Return messages
     End Function
 
